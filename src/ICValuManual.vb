@@ -330,8 +330,8 @@ Public Class ICValuManual
             ' carry one, otherwise Columns("rowid") is Nothing and setting Width fails.
             .Columns("rowid").Width = 35
             .Columns("rowid").HeaderText = "S.No."
-            ' Grid columns are looked up by name without regard to case, so the mixed casing here
-            ' and in the query reaches the same columns.
+            ' Mono looks grid columns up by their exact name, so the names here are in the lower
+            ' case in which the database returns the query's columns.
             .Columns("vochdate").Width = 70
             .Columns("vochdate").ReadOnly = True
             .Columns("vochdate").DefaultCellStyle.BackColor = Color.WhiteSmoke
@@ -344,53 +344,53 @@ Public Class ICValuManual
             .Columns("vochno").Width = 70
             .Columns("vochno").ReadOnly = True
             .Columns("vochno").DefaultCellStyle.BackColor = Color.WhiteSmoke
-            .Columns("TranNo").Width = 35
+            .Columns("tranno").Width = 35
             .Columns("tranno").ReadOnly = True
             .Columns("tranno").DefaultCellStyle.BackColor = Color.WhiteSmoke
-            .Columns("LocaDesc").Width = 80
+            .Columns("locadesc").Width = 80
             .Columns("locadesc").ReadOnly = True
             .Columns("locadesc").DefaultCellStyle.BackColor = Color.WhiteSmoke
 
-            .Columns("DrQty").Width = 65
-            .Columns("DrQty").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("DrQty").ReadOnly = True
+            .Columns("drqty").Width = 65
+            .Columns("drqty").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("drqty").ReadOnly = True
             .Columns("drqty").DefaultCellStyle.BackColor = Color.WhiteSmoke
-            .Columns("DrRate").Width = 65
-            .Columns("DrRate").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("drrate").Width = 65
+            .Columns("drrate").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
             ' Only the two rate columns are editable; CellEndEdit derives the amounts and balances
             ' from them.
-            .Columns("DrRate").ReadOnly = False
+            .Columns("drrate").ReadOnly = False
             .Columns("drrate").DefaultCellStyle.BackColor = Color.WhiteSmoke
-            .Columns("DrAmnt").Width = 65
-            .Columns("DrAmnt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("DrAmnt").ReadOnly = True
+            .Columns("dramnt").Width = 65
+            .Columns("dramnt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("dramnt").ReadOnly = True
             .Columns("dramnt").DefaultCellStyle.BackColor = Color.WhiteSmoke
 
-            .Columns("crQty").Width = 65
-            .Columns("crQty").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("crQty").ReadOnly = True
-            .Columns("crQty").DefaultCellStyle.BackColor = Color.WhiteSmoke
-            .Columns("crRate").Width = 65
-            .Columns("crRate").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("crRate").ReadOnly = False
-            .Columns("crRate").DefaultCellStyle.BackColor = Color.White
-            .Columns("crAmnt").Width = 65
-            .Columns("crAmnt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("crAmnt").ReadOnly = True
-            .Columns("crAmnt").DefaultCellStyle.BackColor = Color.WhiteSmoke
+            .Columns("crqty").Width = 65
+            .Columns("crqty").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("crqty").ReadOnly = True
+            .Columns("crqty").DefaultCellStyle.BackColor = Color.WhiteSmoke
+            .Columns("crrate").Width = 65
+            .Columns("crrate").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("crrate").ReadOnly = False
+            .Columns("crrate").DefaultCellStyle.BackColor = Color.White
+            .Columns("cramnt").Width = 65
+            .Columns("cramnt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("cramnt").ReadOnly = True
+            .Columns("cramnt").DefaultCellStyle.BackColor = Color.WhiteSmoke
 
-            .Columns("balQty").Width = 65
-            .Columns("balQty").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("balQty").ReadOnly = True
-            .Columns("balQty").DefaultCellStyle.BackColor = Color.WhiteSmoke
-            .Columns("balRate").Width = 65
-            .Columns("balRate").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("balRate").ReadOnly = True
-            .Columns("balRate").DefaultCellStyle.BackColor = Color.WhiteSmoke
-            .Columns("balAmnt").Width = 65
-            .Columns("balAmnt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
-            .Columns("balAmnt").ReadOnly = True
-            .Columns("balAmnt").DefaultCellStyle.BackColor = Color.WhiteSmoke
+            .Columns("balqty").Width = 65
+            .Columns("balqty").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("balqty").ReadOnly = True
+            .Columns("balqty").DefaultCellStyle.BackColor = Color.WhiteSmoke
+            .Columns("balrate").Width = 65
+            .Columns("balrate").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("balrate").ReadOnly = True
+            .Columns("balrate").DefaultCellStyle.BackColor = Color.WhiteSmoke
+            .Columns("balamnt").Width = 65
+            .Columns("balamnt").DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
+            .Columns("balamnt").ReadOnly = True
+            .Columns("balamnt").DefaultCellStyle.BackColor = Color.WhiteSmoke
         End With
 
         ' The closing quantity is quantity in, including the opening, less quantity out. Example:
