@@ -49,6 +49,13 @@ Module Helpers
         Return CDec(grid.Rows(row).Cells(col).Value).ToString("0.####")
     End Function
 
+    Sub EditCell(ByVal g As DataGridView, ByVal row As Integer, ByVal col As String, ByVal value As String)
+        g.CurrentCell = g.Rows(row).Cells(col)
+        g.BeginEdit(True)
+        g.EditingControl.Text = value
+        g.EndEdit()
+    End Sub
+
     Function Invoke(ByVal target As Object, ByVal method As String, ByVal ParamArray args() As Object) As Object
         Return target.GetType.GetMethod(method, Flags).Invoke(target, args)
     End Function

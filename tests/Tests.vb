@@ -42,4 +42,74 @@ Module Tests
         frm = OpenForm()
         Expect("2026-01-15", frm.datefm.Value.ToString("yyyy-MM-dd"), "saved date from")
     End Sub
+
+    Public Sub ShowWithoutBranchOrItem()
+        Reset()
+        Dim frm As ICValuManual = OpenForm()
+        frm.BranchList.SetItemChecked(0, False)
+        frm.itemcdfm.Text = "A100"
+        Expect("Invalid Branch Selection!", String.Join("|", Dialogs(Sub() frm.cmdShowReport.PerformClick())), "message")
+        Expect(0, frm.DataGridView1.RowCount, "ledger rows")
+        ' Item A050 has stock only in branch 2, so branch 1 alone starts from A100.
+        frm.BranchList.SetItemChecked(0, True)
+        ShowItem(frm, "")
+        Expect("A100 Apple 3", frm.itemcdfm.Text & " " & frm.itemcdfm_desc.Text & " " & frm.DataGridView1.RowCount, "lowest item")
+    End Sub
+
+    Public Sub NavigationMovesThroughItemsWithStock()
+        Reset()
+        Dim frm As ICValuManual = ShowItem(OpenForm(), "A100")
+        Dim seen As New List(Of String)
+        For Each b As Button In {frm.BForward, frm.BForward, frm.BBack, frm.BFirst, frm.BLast}
+            b.PerformClick()
+            seen.Add(frm.itemcdfm.Text & " " & frm.itemcdfm_desc.Text & " " & frm.DataGridView1.RowCount & " " & frm.tclose.Text)
+        Next
+        Expect("C300 Cherry 1 1|G500 Goods 6 0|C300 Cherry 1 1|A100 Apple 3 75|G500 Goods 6 0", String.Join("|", seen), "items")
+    End Sub
+
+    Public Sub ItemLookupFillsCodeAndDescription()
+        Reset()
+        Dim frm As ICValuManual = OpenForm()
+        Dim listed As String = ""
+        Dim pick As Func(Of Form, String) = Function(h)
+                                                Dim g As DataGridView = h.Controls.OfType(Of DataGridView).First
+                                                listed = String.Join(",", g.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("itemcode").Value))
+                                                Invoke(g, "OnCellDoubleClick", New DataGridViewCellEventArgs(1, 1))
+                                                Return h.Text
+                                            End Function
+        Expect("Help : Item Code", String.Join("|", Dialogs(Sub() frm.h_itemcdfm.PerformClick(), handle:=pick)), "pick list")
+        Expect("A100,B200,C300,G500", listed, "items listed")
+        Expect("B200 Banana", frm.itemcdfm.Text & " " & frm.itemcdfm_desc.Text, "chosen")
+        ' F2 opens the same list; closing it without a choice keeps the code.
+        Dialogs(Sub() Invoke(frm.itemcdfm, "OnKeyDown", New KeyEventArgs(Keys.F2)))
+        Expect("B200 Banana", frm.itemcdfm.Text & " " & frm.itemcdfm_desc.Text, "after F2 and close")
+        frm.itemcdfm.Text = "C300"
+        Expect("Cherry", frm.itemcdfm_desc.Text, "typed code")
+    End Sub
+
+    Public Sub RateEditRecomputesAmountAndBalances()
+        Reset()
+        Dim frm As ICValuManual = ShowItem(OpenForm(), "A100")
+        Dim g As DataGridView = frm.DataGridView1
+        EditCell(g, 1, "drrate", "30")
+        EditCell(g, 2, "crrate", "20")
+        Expect("1000 1000 10|600 1600 13.3333|900 700 9.3333", String.Join("|", Enumerable.Range(0, 3).Select(
+            Function(r) Num(g, r, If(r = 2, "cramnt", "dramnt")) & " " & Num(g, r, "balamnt") & " " & Num(g, r, "balrate"))), "rows")
+    End Sub
+
+    Public Sub SaveWritesRatesAndRebuildsGLLinks()
+        Reset()
+        Dim frm As ICValuManual = ShowItem(OpenForm(), "A100")
+        EditCell(frm.DataGridView1, 1, "drrate", "30")
+        Expect("Are You Sure, Save above changes ?", String.Join("|", Dialogs(Sub() frm.cmdSav.PerformClick(), DialogResult.No)), "question")
+        Expect("0 25 500 OLD", String.Join(" ", Rows("select isnull(calccost,0),costrate,costamnt from ictran where vochno='P002'").Rows(0).ItemArray.Select(Function(x) CDec(x).ToString("0.##"))) & " " &
+               Rows("select dracctcode from gltranlink where vochno='P002'").Rows(0)(0), "after No")
+        Expect("Are You Sure, Save above changes ?", String.Join("|", Dialogs(Sub() frm.cmdSav.PerformClick())), "question")
+        ' The opening row (P001, before the period) is not written; amounts are saved in whole units.
+        Expect("1 12.5 563|1 30 600|0 10 1000", String.Join("|", Rows("select isnull(calccost,0),costrate,costamnt from ictran where vochno in ('P001','P002','S001') order by vochno desc").Rows.Cast(Of DataRow).Select(
+            Function(r) String.Join(" ", r.ItemArray.Select(Function(x) CDec(x).ToString("0.##"))))), "ictran")
+        Expect("1 PURC01 VEND01 500|101 CART01 VEND01 4", String.Join("|", Rows("select tranno,dracctcode,cracctcode,dramount from gltranlink where vochno='P002' order by tranno").Rows.Cast(Of DataRow).Select(
+            Function(r) String.Join(" ", r(0), r(1), r(2), CDec(r(3)).ToString("0.##")))), "links")
+        Expect("600 1600", Num(frm.DataGridView1, 1, "dramnt") & " " & Num(frm.DataGridView1, 1, "balamnt"), "ledger reloaded")
+    End Sub
 End Module
