@@ -3,7 +3,7 @@ Module Program
     <STAThread>
     Function Main() As Integer
         Dim passed As Integer = 0, failed As Integer = 0
-        For Each m As Reflection.MethodInfo In Type.GetType(If(Environment.GetEnvironmentVariable("TESTS"), "DRARELIO.Tests.Tests")).GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.DeclaredOnly)
+        For Each m As Reflection.MethodInfo In GetType(Tests).GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.DeclaredOnly)
             Try
                 m.Invoke(Nothing, Nothing)
                 passed += 1

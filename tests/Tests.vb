@@ -112,4 +112,113 @@ Module Tests
             Function(r) String.Join(" ", r(0), r(1), r(2), CDec(r(3)).ToString("0.##")))), "links")
         Expect("600 1600", Num(frm.DataGridView1, 1, "dramnt") & " " & Num(frm.DataGridView1, 1, "balamnt"), "ledger reloaded")
     End Sub
+
+    Public Sub PrintOpensTheReportWithTheLedger()
+        Reset()
+        Dim frm As ICValuManual = ShowItem(OpenForm(), "A100")
+        Expect("ShowHTMLRpt", String.Join("|", Dialogs(Sub() frm.cmdPrnt.PerformClick())), "dialog")
+        ' Mono's WebBrowser keeps no text, so the HTML is read from the function that Print hands it from.
+        Dim html As String = CStr(Invoke(frm, "ConvertToHtmlFile"))
+        For Each part As String In {"<h1>TEST TRADERS LTD</center>", "For the period : 01/01/2026 - 31/12/2026", ">S.No.</td>", ">P002</td>",
+                                    ">01-02-2026</td>", "Total : </td><td align='left' valign='top' style='border: solid 1px blue;'>120</td>", ">45</td>", ">75</td>"}
+            If Not html.Contains(part) Then Throw New Exception("report lacks " & part)
+        Next
+    End Sub
+
+    Public Sub DoubleClickOnTheTypeOpensTheSourceDocument()
+        Reset()
+        Dim frm As ICValuManual = ShowItem(OpenForm(), "A100")
+        Dim click As Func(Of Integer, Integer, String) = Function(row, col) String.Join("|", Dialogs(
+            Sub() Invoke(frm.DataGridView1, "OnCellDoubleClick", New DataGridViewCellEventArgs(col, row)),
+            handle:=Function(f)
+                        f.Close()
+                        Return f.Name & " " & sLinkDoc & " " & sAccess & " " & sMenudesc
+                    End Function))
+        Expect("ICValuManual P002 11111 Purchase", click(1, 3), "admin, PUR")
+        Expect("", click(1, 2), "other column")
+        Expect("", click(0, 3), "opening row: no menu")
+        frm.Close()
+        frm = ShowItem(OpenForm(uid:="clerk"), "A100")
+        Expect("", click(1, 3), "clerk, PUR menu without alowview")
+        Expect("ICValuManual S001 00001 Sales", click(2, 3), "clerk, SLS")
+    End Sub
+
+    Public Sub BranchButtonsCheckAllOrTheDefault()
+        Reset()
+        Dim frm As ICValuManual = OpenForm(bid:="2")
+        frm.BranAll.PerformClick()
+        Expect(2, frm.BranchList.CheckedItems.Count, "all")
+        frm.BranchList.SetItemChecked(1, False)
+        frm.BranDefault.PerformClick()
+        Expect("2 - North", String.Join("|", frm.BranchList.CheckedItems.Cast(Of Object)), "default")
+    End Sub
+
+    Public Sub LinkedDocumentShowsItsLedgerAtOnce()
+        Reset()
+        sbranlist = ""
+        Dim frm As ICValuManual = OpenForm(linkdoc:="A100")
+        Expect("A100 4 130", frm.itemcdfm.Text & " " & frm.DataGridView1.RowCount & " " & frm.ttrdr.Text, "ledger")
+    End Sub
+
+    ' Keys go through the form's message loop, so the form is shown as the host shows it, with
+    ' ShowDialog; SendKeys needs a window manager to make the form active.
+    Public Sub EnterMovesOnAsTabAndCloseCloses()
+        Reset()
+        Dim frm As ICValuManual = CType(New MAINCLASS().CallForm(Para()), ICValuManual)
+        Dim keys As New Queue(Of String)({"{TAB}", "{ENTER}"})
+        Dim focused As New List(Of String)
+        Dim t As New Timer With {.Interval = 300}
+        AddHandler t.Tick, Sub()
+                               If keys.Count < 2 Then
+                                   focused.Add(frm.ActiveControl.Name)
+                               End If
+                               If keys.Count = 0 Then
+                                   frm.cmdExt.PerformClick()
+                               Else
+                                   frm.itemcdfm.Focus()
+                                   SendKeys.Send(keys.Dequeue)
+                               End If
+                           End Sub
+        t.Start()
+        frm.ShowDialog()
+        t.Dispose()
+        Expect(focused(0), focused(1), "control after Enter, as after Tab")
+        If focused(0) = "itemcdfm" Then Throw New Exception("Tab did not move on")
+        Expect(False, frm.Visible, "shown after Close")
+    End Sub
+
+    ' Each voucher type's given SQL, run as the Save runs it: "tranno dr cr dramount cramount" of
+    ' each gltranlink row, or the database's refusal shown in the code's own message box.
+    Public Sub GenrGLLinkBuildsTheLinksOfEachVoucherType()
+        Reset()
+        OpenForm().Close()
+        Dim expected As New Dictionary(Of String, String) From {
+            {"1 CRV C001", "1 CASH01 CUST01 100 100|2 BANK01 CUST01 50 50|4 ONLN01 CUST01 25 25"},
+            {"1 CPV V001", "1 CUST01 CASH01 10 10|3 CUST01 CARD01 5 5"},
+            {"1 SLS S001", "1  SALE01 0 900|1 COMM01 SPER01 9 9|101  COMM02 0 5|102 CUST01 CART01 6 6|103 CUST01 PLMB01 7 7|104 CUST01 CARD01 8 8|106 ADJ01 CUST01 2 2| CONS01 PURC01 562.5 562.5| CUST01  900 0"},
+            {"1 SRT R001", "1 PURC01 CONS01 25 25|1 SALE01  40 0|1 SPER01 COMM01 1 1|101 CART01 CUST01 2 2|104 ADJ01 CUST01 3 3|106 COMM02 COMM99 1 1|  CUST01 0 40"},
+            {"1 PUR P002", "1 PURC01 VEND01 500 500|101 CART01 VEND01 4 4"},
+            {"1 PRT T001", "1 VEND01 PURC01 25 25"},
+            {"1 IMP I001", "1  VEND02 0 90|1 PURC01  90 0|2  DUTY01 0 15"},
+            {"2 INT_ADD N001", "1 PURC01 TRF01 40 40"},
+            {"1 INT_LESS N001", "1 TRF01 SALE01 40 40"},
+            {"1 HRPRL H003", "1 410024 EMP01 800 800|1 410024 EMP02 700 700"}}
+        For Each v As String In {"1 DSP D001", "1 ADJ J001", "1 HRADV H001", "1 HRLOAN H002"}
+            expected.Add(v, "GROUP BY")
+        Next
+        For Each v As KeyValuePair(Of String, String) In expected
+            Dim p() As String = v.Key.Split(" "c)
+            Dim shown As List(Of String) = Dialogs(Sub() GenrGLLink(CInt(p(0)), p(1), p(2)))
+            Dim links As String = String.Join("|", Rows("select tranno,dracctcode,cracctcode,dramount,cramount from gltranlink where brancode=" & p(0) & " and vochno='" & p(2) &
+                "' and iscancel=0 order by tranno,dracctcode,cracctcode").Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r(0), r(1), r(2), CDec(r(3)).ToString("0.##"), CDec(r(4)).ToString("0.##"))))
+            If v.Value = "GROUP BY" Then
+                If shown.Count <> 1 OrElse Not shown(0).Contains("must appear in the GROUP BY clause") Then Throw New Exception(v.Key & ": " & String.Join("|", shown))
+            Else
+                Expect(v.Value, String.Join("|", shown) & links, v.Key)
+            End If
+        Next
+        ' A second run replaces the voucher's links rather than adding to them.
+        GenrGLLink(1, "CRV", "C001")
+        Expect(3, Rows("select * from gltranlink where vochno='C001'").Rows.Count, "CRV links after a second run")
+    End Sub
 End Module
