@@ -1,10 +1,12 @@
--- A small company for the example's start: two branches, one year, one user, a few items.
+-- A small company for the example's start: two branches, one year, one user, a few items, and
+-- a menu row that opens purchase vouchers (in this component, the valuation screen stands in).
 delete from adcomp; delete from adbranch; delete from adyear; delete from aduser;
-delete from icitemctrl; delete from icitems; delete from icloca; delete from ictran;
+delete from ADMenu; delete from icitemctrl; delete from icitems; delete from icloca; delete from ictran;
 insert into adcomp values ('01', 'Sample Traders', 'SAMPLE TRADERS LTD');
 insert into adbranch values (1, 'Main'), (2, 'North');
 insert into adyear values ('2026', '2026-01-01', '2026-12-31', '');
 insert into aduser values ('admin', 'A');
+insert into ADMenu values ('IC', 'M1', 1, 'Purchase', 0, 0, 0, '', 'T', 'ICValuManual', 'PUR', 0);
 insert into icitemctrl values ('C1', 'SALE01', 'PURC01', 'CONS01', 'COMM01');
 insert into icitems values ('A100', 'Apple', 'C1', 0), ('B200', 'Banana', 'C1', 0);
 insert into icloca values (1, 'L1', 'Main Store'), (2, 'L1', 'North Store');
