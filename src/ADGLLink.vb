@@ -5,15 +5,15 @@ Module ADGLLink
     Dim tservchgs As Double = 0, mincmcode As String = ""
     Public Sub RemoveGLLink(ByVal m_brancode, ByVal m_vochtype, ByVal m_vochno)
         mQuery = "update gltran" & sYearTag & " set iscancel=1 "
-        mQuery = mQuery & "Where brancode=" & m_brancode & " and vochtype='" & m_vochtype & "' and vochno='" & m_vochno & "' "
-        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+        mQuery = mQuery & "Where brancode=? and vochtype=? and vochno=? "
+        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
         If Len(Trim(mErrMessage)) <> 0 Then
             MsgBox(mErrMessage & " - " & mQuery)
             Exit Sub
         End If
         mQuery = "update gltranlink" & sYearTag & " set iscancel=1 "
-        mQuery = mQuery & "Where brancode=" & m_brancode & " and vochtype='" & m_vochtype & "' and vochno='" & m_vochno & "' "
-        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+        mQuery = mQuery & "Where brancode=? and vochtype=? and vochno=? "
+        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
         If Len(Trim(mErrMessage)) <> 0 Then
             MsgBox(mErrMessage & " - " & mQuery)
             Exit Sub
@@ -21,16 +21,18 @@ Module ADGLLink
     End Sub
     Public Sub GenrGLLink(ByVal m_brancode, ByVal m_vochtype, ByVal m_vochno)
         mErrMessage = ""
+        ' INT_ADD and INT_LESS write and delete their links under INT, so INT is the type cancelled.
+        Dim mcanceltype As String = IIf(m_vochtype = "INT_ADD" Or m_vochtype = "INT_LESS", "INT", m_vochtype)
         mQuery = "update gltran" & sYearTag & " set iscancel=1 "
-        mQuery = mQuery & "Where brancode=" & m_brancode & " and vochtype='" & m_vochtype & "' and vochno='" & m_vochno & "' "
-        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+        mQuery = mQuery & "Where brancode=? and vochtype=? and vochno=? "
+        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, mcanceltype, m_vochno)
         If Len(Trim(mErrMessage)) <> 0 Then
             MsgBox(mErrMessage & " - " & mQuery)
             Exit Sub
         End If
         mQuery = "update gltranlink" & sYearTag & " set iscancel=1 "
-        mQuery = mQuery & "Where brancode=" & m_brancode & " and vochtype='" & m_vochtype & "' and vochno='" & m_vochno & "' "
-        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+        mQuery = mQuery & "Where brancode=? and vochtype=? and vochno=? "
+        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, mcanceltype, m_vochno)
         If Len(Trim(mErrMessage)) <> 0 Then
             MsgBox(mErrMessage & " - " & mQuery)
             Exit Sub
@@ -52,8 +54,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CRV_CASH',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.collcash,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -74,8 +76,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CRV_CHEQ',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and a.collcheq<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -96,8 +98,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CRV_CARD',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.collcard,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -118,8 +120,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CRV_ONLINE',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.collonline,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -142,8 +144,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CPV_CASH',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.collcash,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -164,8 +166,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CPV_CHEQ',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and a.collcheq<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -186,8 +188,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CPV_CARD',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.collcard,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -208,8 +210,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refdocno,0,'','',0,0,'','CPV_ONLINE',0 "
                 mQuery = mQuery & "From (oemast" & sYearTag & " a left join glaccts b on b.brancode=a.brancode and b.acctcode=a.corrcode) "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.collonline,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.doctype='" & m_vochtype & "' and a.docno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.doctype=? and a.docno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -223,10 +225,10 @@ Module ADGLLink
             Dim mdt As DataTable
             mQuery = "select a.* "
             mQuery = mQuery & "from glmast a "
-            mQuery = mQuery & "where a.brancode=" & m_brancode & " "
-            mQuery = mQuery & "and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
+            mQuery = mQuery & "where a.brancode=? "
+            mQuery = mQuery & "and a.vochtype=? and a.vochno=? "
             mQuery = mQuery & "order by a.brancode,a.vochtype,a.vochno "
-            mdt = getdata(dsnCompType, dsnCompStr, mQuery)
+            mdt = getdata(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
             If mdt.Rows.Count >= 1 Then
                 mreccode = IIf(IsDBNull(mdt.Rows(0)("prtyname")), "", mdt.Rows(0)("prtyname"))
             End If
@@ -246,9 +248,9 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
                 mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,a.corrcode,a.prtyname,a.refno "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -272,8 +274,8 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -295,8 +297,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','CSL_COMM2',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.commamnt2,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -321,8 +323,8 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) and isnull(b.commamnt,0)<>0 "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -343,8 +345,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','CSL_CART',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.cartamnt,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -365,8 +367,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','CSL_PLUMB',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.plumbchgs,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -387,8 +389,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','CSL_CARD',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.cardchgs,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -409,8 +411,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','CSL_ADJ',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.adjamnt,0)>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -431,8 +433,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','CSL_ADJ',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.adjamnt,0)<0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -454,10 +456,10 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) and abs(b.costamnt)<>0 "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
                 mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,"
                 mQuery = mQuery & "d.conscode,d.purccode,a.prtyname,a.refno "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -481,9 +483,9 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
                 mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,a.corrcode,a.prtyname,a.refno "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -504,8 +506,8 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -527,8 +529,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','SRT_CART',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.cartamnt,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -549,8 +551,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','SRT_PLUMB',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.plumbchgs,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -571,8 +573,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','SRT_CARD',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.cardchgs,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -593,8 +595,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','SRT_ADJ',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.adjamnt,0)>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -615,8 +617,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','SRT_ADJ',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.adjamnt,0)<0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -639,8 +641,8 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) and isnull(b.commamnt,0)<>0 "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -661,8 +663,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'','SRT_COMM2',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.commamnt2,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -685,8 +687,8 @@ Module ADGLLink
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) and abs(b.costamnt)<>0 "
-                mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -711,8 +713,8 @@ Module ADGLLink
             mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
             mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
             mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-            mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+            mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
             If Len(Trim(mErrMessage)) <> 0 Then
                 MsgBox(mErrMessage & " - " & mQuery)
                 Exit Sub
@@ -735,8 +737,8 @@ Module ADGLLink
             mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
             mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
             mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-            mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+            mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
             If Len(Trim(mErrMessage)) <> 0 Then
                 MsgBox(mErrMessage & " - " & mQuery)
                 Exit Sub
@@ -753,15 +755,15 @@ Module ADGLLink
                     mQuery = mQuery & "select b.brancode,b.vochtype,b.vochno,b.vochdate,1,"
                     mQuery = mQuery & "d.conscode,d.purccode,abs(sum(abs(b.costamnt))),abs(sum(abs(b.costamnt))),"
                     mQuery = mQuery & "'TO RECORD CONSUMPTION','TO RECORD CONSUMPTION','TO RECORD CONSUMPTION','TO RECORD CONSUMPTION',"
-                    mQuery = mQuery & "a.refno,b.tranno,b.itemcode,c.itemdesc,b.qty,b.pctrcode,b.pctrdesc,0 "
+                    mQuery = mQuery & "a.refno,min(b.tranno),min(b.itemcode),min(c.itemdesc),sum(b.qty),b.pctrcode,b.pctrdesc,0 "
                     mQuery = mQuery & "From ictran" & sYearTag & " b "
                     mQuery = mQuery & "left join glmast" & sYearTag & " a on a.brancode=b.brancode and a.vochtype=b.vochtype and a.vochno=b.vochno "
                     mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                     mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                     mQuery = mQuery & "where (b.iscancel Is null Or b.iscancel<=0) "
-                    mQuery = mQuery & "And b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                    mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,d.conscode,a.refno,b.pctrcode,b.pctrdesc "
-                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                    mQuery = mQuery & "And b.brancode=? and b.vochtype=? and b.vochno=? "
+                    mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,d.conscode,d.purccode,a.refno,b.pctrcode,b.pctrdesc "
+                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                     If Len(Trim(mErrMessage)) <> 0 Then
                         MsgBox(mErrMessage & " - " & mQuery)
                         Exit Sub
@@ -775,15 +777,15 @@ Module ADGLLink
                     mQuery = mQuery & "select b.brancode,b.vochtype,b.vochno,b.vochdate,1,"
                     mQuery = mQuery & "d.purccode,d.conscode,abs(sum(abs(b.costamnt))),abs(sum(abs(b.costamnt))),"
                     mQuery = mQuery & "'TO RECORD CONSUMPTION','TO RECORD CONSUMPTION','TO RECORD CONSUMPTION','TO RECORD CONSUMPTION',"
-                    mQuery = mQuery & "a.refno,b.tranno,b.itemcode,c.itemdesc,b.qty,b.pctrcode,b.pctrdesc,0 "
+                    mQuery = mQuery & "a.refno,min(b.tranno),min(b.itemcode),min(c.itemdesc),sum(b.qty),b.pctrcode,b.pctrdesc,0 "
                     mQuery = mQuery & "From ictran" & sYearTag & " b "
                     mQuery = mQuery & "left join glmast" & sYearTag & " a on a.brancode=b.brancode and a.vochtype=b.vochtype and a.vochno=b.vochno "
                     mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                     mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                     mQuery = mQuery & "where (b.iscancel Is null Or b.iscancel<=0) "
-                    mQuery = mQuery & "And b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                    mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,d.conscode,a.refno,b.pctrcode,b.pctrdesc "
-                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                    mQuery = mQuery & "And b.brancode=? and b.vochtype=? and b.vochno=? "
+                    mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,d.conscode,d.purccode,a.refno,b.pctrcode,b.pctrdesc "
+                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                     If Len(Trim(mErrMessage)) <> 0 Then
                         MsgBox(mErrMessage & " - " & mQuery)
                         Exit Sub
@@ -801,15 +803,15 @@ Module ADGLLink
                 mQuery = mQuery & "select b.brancode,b.vochtype,b.vochno,b.vochdate,1,"
                 mQuery = mQuery & "d.conscode,d.purccode,sum(abs(b.costamnt)),sum(abs(b.costamnt)),"
                 mQuery = mQuery & "'TO RECORD ADJUSTMENT','TO RECORD ADJUSTMENT','TO RECORD ADJUSTMENT','TO RECORD ADJUSTMENT',"
-                mQuery = mQuery & "a.refno,b.tranno,b.itemcode,c.itemdesc,b.qty,b.pctrcode,b.pctrdesc,0 "
+                mQuery = mQuery & "a.refno,min(b.tranno),min(b.itemcode),min(c.itemdesc),sum(b.qty),b.pctrcode,b.pctrdesc,0 "
                 mQuery = mQuery & "From ictran" & sYearTag & " b "
                 mQuery = mQuery & "left join glmast" & sYearTag & " a on a.brancode=b.brancode and a.vochtype=b.vochtype and a.vochno=b.vochno "
                 mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                 mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                 mQuery = mQuery & "where (b.iscancel Is null Or b.iscancel<=0) "
-                mQuery = mQuery & "And b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,d.conscode,a.refno,b.pctrcode,b.pctrdesc "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "And b.brancode=? and b.vochtype=? and b.vochno=? "
+                mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,d.conscode,d.purccode,a.refno,b.pctrcode,b.pctrdesc "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -832,8 +834,8 @@ Module ADGLLink
             mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
             mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
             mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) and (b.trantype is null or b.trantype<>'ACCOUNTS') "
-            mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+            mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
             If Len(Trim(mErrMessage)) <> 0 Then
                 MsgBox(mErrMessage & " - " & mQuery)
                 Exit Sub
@@ -854,8 +856,8 @@ Module ADGLLink
             mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
             mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
             mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) and (b.trantype is null or b.trantype<>'ACCOUNTS') "
-            mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+            mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
             If Len(Trim(mErrMessage)) <> 0 Then
                 MsgBox(mErrMessage & " - " & mQuery)
                 Exit Sub
@@ -872,8 +874,8 @@ Module ADGLLink
             mQuery = mQuery & "From ictranaccts" & sYearTag & " b "
             mQuery = mQuery & "left join glmast" & sYearTag & " a on a.brancode=b.brancode and a.vochtype=b.vochtype and a.vochno=b.vochno "
             mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) and b.trantype='ACCOUNTS' "
-            mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+            mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+            mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
             If Len(Trim(mErrMessage)) <> 0 Then
                 MsgBox(mErrMessage & " - " & mQuery)
                 Exit Sub
@@ -897,8 +899,8 @@ Module ADGLLink
                     mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                     mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                     mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-                    mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                    mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                     If Len(Trim(mErrMessage)) <> 0 Then
                         MsgBox(mErrMessage & " - " & mQuery)
                         Exit Sub
@@ -922,8 +924,8 @@ Module ADGLLink
                     mQuery = mQuery & "left join icitems" & sYearTag & " c on c.itemcode=b.itemcode "
                     mQuery = mQuery & "left join icitemctrl" & sYearTag & " d on d.ctrlcode=c.ctrlcode "
                     mQuery = mQuery & "where (b.iscancel is null or b.iscancel<=0) "
-                    mQuery = mQuery & "and b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                    mQuery = mQuery & "and b.brancode=? and b.vochtype=? and b.vochno=? "
+                    mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                     If Len(Trim(mErrMessage)) <> 0 Then
                         MsgBox(mErrMessage & " - " & mQuery)
                         Exit Sub
@@ -946,8 +948,8 @@ Module ADGLLink
                 mQuery = mQuery & "a.refno,0,'','',0,0,'',0 "
                 mQuery = mQuery & "From glmast" & sYearTag & " a "
                 mQuery = mQuery & "where (a.iscancel is null or a.iscancel<=0) and isnull(a.cartamnt,0)<>0 "
-                mQuery = mQuery & "and a.brancode=" & m_brancode & " and a.vochtype='" & m_vochtype & "' and a.vochno='" & m_vochno & "' "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "and a.brancode=? and a.vochtype=? and a.vochno=? "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -966,9 +968,9 @@ Module ADGLLink
                 mQuery = mQuery & "b.cheqno,0,'','',0,0,'',0 "
                 mQuery = mQuery & "From HRTran b "
                 mQuery = mQuery & "where (b.iscancel Is null Or b.iscancel<=0) "
-                mQuery = mQuery & "And b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,b.empcode,b.corrcode,b.remarks,b.cheqno "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "And b.brancode=? and b.vochtype=? and b.vochno=? "
+                mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,b.empcode,b.corrcode,b.remarks,b.bremarks,b.cheqno "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -987,9 +989,9 @@ Module ADGLLink
                 mQuery = mQuery & "b.cheqno,0,'','',0,0,'',0 "
                 mQuery = mQuery & "From HRTran b "
                 mQuery = mQuery & "where (b.iscancel Is null Or b.iscancel<=0) "
-                mQuery = mQuery & "And b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
-                mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,b.empcode,b.corrcode,b.remarks,b.cheqno "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mQuery = mQuery & "And b.brancode=? and b.vochtype=? and b.vochno=? "
+                mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,b.empcode,b.corrcode,b.remarks,b.bremarks,b.cheqno "
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -1010,9 +1012,9 @@ Module ADGLLink
                 mQuery = mQuery & "'',0,'','',0,0,'',0 "
                 mQuery = mQuery & "From HRTran b "
                 mQuery = mQuery & "where (b.iscancel Is null Or b.iscancel<=0) and isnull(b.netpay,0)<>0 "
-                mQuery = mQuery & "And b.brancode=" & m_brancode & " and b.vochtype='" & m_vochtype & "' and b.vochno='" & m_vochno & "' "
+                mQuery = mQuery & "And b.brancode=? and b.vochtype=? and b.vochno=? "
                 mQuery = mQuery & "group by b.brancode,b.vochtype,b.vochno,b.vochdate,b.empcode "
-                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+                mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
                 If Len(Trim(mErrMessage)) <> 0 Then
                     MsgBox(mErrMessage & " - " & mQuery)
                     Exit Sub
@@ -1020,14 +1022,14 @@ Module ADGLLink
             End If
         End If
 
-        mQuery = "delete from gltran" & sYearTag & " where iscancel=1 and brancode=" & m_brancode & " and vochtype='" & m_vochtype & "' and vochno='" & m_vochno & "' "
-        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+        mQuery = "delete from gltran" & sYearTag & " where iscancel=1 and brancode=? and vochtype=? and vochno=? "
+        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
         If Len(Trim(mErrMessage)) <> 0 Then
             MsgBox(mErrMessage & " - " & mQuery)
             Exit Sub
         End If
-        mQuery = "delete from gltranlink" & sYearTag & " where iscancel=1 and brancode=" & m_brancode & " and vochtype='" & m_vochtype & "' and vochno='" & m_vochno & "' "
-        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery)
+        mQuery = "delete from gltranlink" & sYearTag & " where iscancel=1 and brancode=? and vochtype=? and vochno=? "
+        mErrMessage = exec_sql(dsnCompType, dsnCompStr, mQuery, m_brancode, m_vochtype, m_vochno)
         If Len(Trim(mErrMessage)) <> 0 Then
             MsgBox(mErrMessage & " - " & mQuery)
             Exit Sub

@@ -132,9 +132,9 @@ Module ADGeneral
     End Function
 
     ' Returns "" when the statement runs, else the error's message.
-    Public Function exec_sql(ByVal mtype As String, ByVal mconstr As String, ByVal mquery As String) As String
+    Public Function exec_sql(ByVal mtype As String, ByVal mconstr As String, ByVal mquery As String, ByVal ParamArray mparams() As Object) As String
         Try
-            Using cmd As Common.DbCommand = NewCommand(mtype, mconstr, mquery, New Object() {}), conn As Common.DbConnection = cmd.Connection
+            Using cmd As Common.DbCommand = NewCommand(mtype, mconstr, mquery, mparams), conn As Common.DbConnection = cmd.Connection
                 conn.Open()
                 cmd.ExecuteNonQuery()
             End Using

@@ -188,7 +188,7 @@ Module Tests
     End Sub
 
     ' Each voucher type's given SQL, run as the Save runs it: "tranno dr cr dramount cramount" of
-    ' each gltranlink row, or the database's refusal shown in the code's own message box.
+    ' each gltranlink row, after any message box the code shows.
     Public Sub GenrGLLinkBuildsTheLinksOfEachVoucherType()
         Reset()
         OpenForm().Close()
@@ -198,27 +198,28 @@ Module Tests
             {"1 SLS S001", "1  SALE01 0 900|1 COMM01 SPER01 9 9|101  COMM02 0 5|102 CUST01 CART01 6 6|103 CUST01 PLMB01 7 7|104 CUST01 CARD01 8 8|106 ADJ01 CUST01 2 2| CONS01 PURC01 562.5 562.5| CUST01  900 0"},
             {"1 SRT R001", "1 PURC01 CONS01 25 25|1 SALE01  40 0|1 SPER01 COMM01 1 1|101 CART01 CUST01 2 2|104 ADJ01 CUST01 3 3|106 COMM02 COMM99 1 1|  CUST01 0 40"},
             {"1 PUR P002", "1 PURC01 VEND01 500 500|101 CART01 VEND01 4 4"},
+            {"1 PUR P'07", "1 PURC01 VEND01 7 7"},
             {"1 PRT T001", "1 VEND01 PURC01 25 25"},
             {"1 IMP I001", "1  VEND02 0 90|1 PURC01  90 0|2  DUTY01 0 15"},
             {"2 INT_ADD N001", "1 PURC01 TRF01 40 40"},
             {"1 INT_LESS N001", "1 TRF01 SALE01 40 40"},
-            {"1 HRPRL H003", "1 410024 EMP01 800 800|1 410024 EMP02 700 700"}}
-        For Each v As String In {"1 DSP D001", "1 ADJ J001", "1 HRADV H001", "1 HRLOAN H002"}
-            expected.Add(v, "GROUP BY")
-        Next
+            {"1 HRPRL H003", "1 410024 EMP01 800 800|1 410024 EMP02 700 700"},
+            {"1 DSP D001", "1 CONS01 PURC01 10 10"},
+            {"1 RET E001", "1 PURC01 CONS01 12 12"},
+            {"1 ADJ J001", "1 CONS01 PURC01 10 10"},
+            {"1 HRADV H001", "1 EMP01 CASH01 300 300"},
+            {"1 HRLOAN H002", "1 EMP01 CASH01 400 400"}}
         For Each v As KeyValuePair(Of String, String) In expected
             Dim p() As String = v.Key.Split(" "c)
             Dim shown As List(Of String) = Dialogs(Sub() GenrGLLink(CInt(p(0)), p(1), p(2)))
-            Dim links As String = String.Join("|", Rows("select tranno,dracctcode,cracctcode,dramount,cramount from gltranlink where brancode=" & p(0) & " and vochno='" & p(2) &
+            Dim links As String = String.Join("|", Rows("select tranno,dracctcode,cracctcode,dramount,cramount from gltranlink where brancode=" & p(0) & " and vochno='" & p(2).Replace("'", "''") &
                 "' and iscancel=0 order by tranno,dracctcode,cracctcode").Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r(0), r(1), r(2), CDec(r(3)).ToString("0.##"), CDec(r(4)).ToString("0.##"))))
-            If v.Value = "GROUP BY" Then
-                If shown.Count <> 1 OrElse Not shown(0).Contains("must appear in the GROUP BY clause") Then Throw New Exception(v.Key & ": " & String.Join("|", shown))
-            Else
-                Expect(v.Value, String.Join("|", shown) & links, v.Key)
-            End If
+            Expect(v.Value, String.Join("|", shown) & links, v.Key)
         Next
         ' A second run replaces the voucher's links rather than adding to them.
         GenrGLLink(1, "CRV", "C001")
         Expect(3, Rows("select * from gltranlink where vochno='C001'").Rows.Count, "CRV links after a second run")
+        GenrGLLink(2, "INT_ADD", "N001")
+        Expect(1, Rows("select * from gltranlink where vochno='N001' and brancode=2").Rows.Count, "INT_ADD links after a second run")
     End Sub
 End Module

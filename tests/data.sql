@@ -30,7 +30,9 @@ insert into ictran (brancode, vochtype, vochno, vochdate, tranno, itemcode, loca
  (2, 'INT', 'N001', '2026-03-13', 1, 'G500', 'L1', 4, 1, 1, 10, 40, 40, 40, 0, 0, 0, '', '', 0),
  (1, 'INT', 'N001', '2026-03-13', 1, 'G500', 'L1', 4, -1, 1, 10, 40, 40, 40, 0, 0, 0, '', '', 0),
  (1, 'DSP', 'D001', '2026-03-14', 1, 'G500', 'L1', 1, -1, 1, 10, 10, 10, 10, 0, 0, 0, '', '', 0),
- (1, 'ADJ', 'J001', '2026-03-15', 1, 'G500', 'L1', 1, 1, 1, 10, 10, 10, 10, 0, 0, 0, '', '', 0);
+ (1, 'ADJ', 'J001', '2026-03-15', 1, 'G500', 'L1', 1, 1, 1, 10, 10, 10, 10, 0, 0, 0, '', '', 0),
+ (1, 'RET', 'E001', '2026-03-16', 1, 'G500', 'L1', 1, 1, 0, 12, 12, 12, 12, 0, 0, 0, '', '', 0),
+ (1, 'PUR', 'P''07', '2026-03-16', 1, 'G500', 'L1', 1, 1, 0, 7, 7, 7, 7, 0, 0, 0, '', '', 0);
 insert into ictranaccts values (1, 'IMP', 'I001', '2026-03-12', 2, 'DUTY01', 15, 'ACCOUNTS', 0);
 insert into glaccts values (1, 'CUST01', 'Customer One');
 insert into glmast (brancode, vochtype, vochno, vochdate, corrcode, prtyname, refno, spercode, commcode2, commamnt2,
@@ -42,7 +44,8 @@ insert into glmast (brancode, vochtype, vochno, vochdate, corrcode, prtyname, re
  (1, 'PUR', 'P002', '2026-02-01', 'VEND01', 'Vendor One', 'REF3', '', '', 0, 'CART01', 4, '', 0, '', 0, '', 0, 0, 0, 0),
  (1, 'PRT', 'T001', '2026-03-11', 'VEND01', 'Vendor One', 'REF4', '', '', 0, '', 0, '', 0, '', 0, '', 0, 0, 0, 0),
  (1, 'IMP', 'I001', '2026-03-12', 'VEND02', 'Vendor Two', 'REF5', '', '', 0, '', 0, '', 0, '', 0, '', 0, 0, 0, 0),
- (1, 'INT', 'N001', '2026-03-13', 'TRF01', 'Transfer', 'REF6', '', '', 0, '', 0, '', 0, '', 0, '', 0, 2, 1, 0);
+ (1, 'INT', 'N001', '2026-03-13', 'TRF01', 'Transfer', 'REF6', '', '', 0, '', 0, '', 0, '', 0, '', 0, 2, 1, 0),
+ (1, 'PUR', 'P''07', '2026-03-16', 'VEND01', 'Vendor One', 'REF7', '', '', 0, '', 0, '', 0, '', 0, '', 0, 0, 0, 0);
 insert into oemast values (1, 'CRV', 'C001', '2026-03-02', 'CUST01', 'DOC1', 'CASH01', 100, 'BANK01', 50, 'CARD01', 0,
   'ONLN01', 25, 0),
  (1, 'CPV', 'V001', '2026-03-03', 'CUST01', 'DOC2', 'CASH01', 10, 'BANK01', 0, 'CARD01', 5, 'ONLN01', 0, 0);
