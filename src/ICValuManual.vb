@@ -169,10 +169,9 @@ Public Class ICValuManual
             If Len(Trim(sbranlist)) <> 0 Then
                 sbranlist = sbranlist & ","
             End If
-            ' Only the first character of each checked entry is taken, so this assumes
-            ' one-character branch codes: "3 - Main" contributes 3. The list goes into the SQL
-            ' unquoted, e.g. in(1,3).
-            sbranlist = sbranlist & Microsoft.VisualBasic.Left(UCase(itemx.ToString), 1)
+            ' The branch code is the part of each checked entry before " - ": "10 - Main"
+            ' contributes 10. The list goes into the SQL unquoted, e.g. in(1,10).
+            sbranlist = sbranlist & Split(itemx.ToString, " - ")(0)
         Next
         If Not (Len(Trim(sbranlist)) > 0) Then
             MsgBox("Invalid Branch Selection!")
@@ -573,8 +572,8 @@ Public Class ICValuManual
         Dim i As Integer
         For i = 0 To BranchList.Items.Count - 1
             BranchList.SelectedItem = i
-            ' Same one-character branch code rule as the list built in cmdShowReport.
-            If Val(Microsoft.VisualBasic.Left(UCase(BranchList.Items(i).ToString), 1)) = sBranCode Then
+            ' The branch code is read as in the list built in cmdShowReport.
+            If Val(Split(BranchList.Items(i).ToString, " - ")(0)) = sBranCode Then
                 BranchList.SetItemCheckState(i, CheckState.Checked)
             Else
                 BranchList.SetItemCheckState(i, CheckState.Unchecked)
@@ -666,6 +665,11 @@ Public Class ICValuManual
                             Exit Sub
                         End If
 
+                        ' An inter-branch transfer's links are made as INT_ADD on its receipt
+                        ' and INT_LESS on its issue.
+                        If vochtype = "INT" Then
+                            vochtype = IIf(Val(.Rows(rowx).Cells("drqty").Value) <> 0, "INT_ADD", "INT_LESS")
+                        End If
                         ' This is called once per updated line, so a voucher with several lines
                         ' for this item has its links regenerated once for each line.
                         Call GenrGLLink(brancode, vochtype, vochno)
@@ -717,10 +721,10 @@ Public Class ICValuManual
             For rowx = e.RowIndex To DataGridView1.RowCount - 1
                 If IsDBNull(DataGridView1.Rows(rowx).Cells("drqty").Value) Then
                 Else
-                    If IsDBNull(DataGridView1.Rows(rowx).Cells("drrate").Value) Then
+                    If IsDBNull(DataGridView1.Rows(rowx).Cells("drrate").Value) Or (Val(DataGridView1.Rows(rowx).Cells("tranno").Value) = 0 And Val(DataGridView1.Rows(rowx).Cells("drrate").Value) = 0) Then
                     Else
                         ' Amount is quantity times rate, rounded to 2 places. Example: 12 at 3.375
-                        ' gives 40.5.
+                        ' gives 40.5. An opening row (tranno 0) whose rate is still 0 keeps its amount.
                         DataGridView1.Rows(rowx).Cells("dramnt").Value = Math.Round(Val(DataGridView1.Rows(rowx).Cells("drqty").Value) * Val(DataGridView1.Rows(rowx).Cells("drrate").Value), 2)
                     End If
                 End If

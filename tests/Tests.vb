@@ -54,6 +54,13 @@ Module Tests
         frm.BranchList.SetItemChecked(0, True)
         ShowItem(frm, "")
         Expect("A100 Apple 3", frm.itemcdfm.Text & " " & frm.itemcdfm_desc.Text & " " & frm.DataGridView1.RowCount, "lowest item")
+        ' A branch code of two digits filters on the whole code.
+        Sql("insert into adbranch values (10, 'Ten'); insert into ictran (brancode, vochtype, vochno, vochdate, tranno, itemcode, locacode, qty, drcrsign, stcktran, costamnt) values (10, 'PUR', 'P010', '2026-03-01', 1, 'A100', 'L1', 3, 1, 1, 6)")
+        frm = OpenForm()
+        frm.BranchList.SetItemChecked(0, False)
+        frm.BranchList.SetItemChecked(2, True)
+        ShowItem(frm, "A100")
+        Expect("P010", String.Join("|", frm.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("vochno").Value)), "branch 10 ledger")
     End Sub
 
     Public Sub NavigationMovesThroughItemsWithStock()
@@ -91,6 +98,8 @@ Module Tests
         Reset()
         Dim frm As ICValuManual = ShowItem(OpenForm(), "A100")
         Dim g As DataGridView = frm.DataGridView1
+        ' A rate typed on the opening row's issue side leaves the opening amount as it is.
+        EditCell(g, 0, "crrate", "5")
         EditCell(g, 1, "drrate", "30")
         EditCell(g, 2, "crrate", "20")
         Expect("1000 1000 10|600 1600 13.3333|900 700 9.3333", String.Join("|", Enumerable.Range(0, 3).Select(
@@ -111,6 +120,12 @@ Module Tests
         Expect("1 PURC01 VEND01 500|101 CART01 VEND01 4", String.Join("|", Rows("select tranno,dracctcode,cracctcode,dramount from gltranlink where vochno='P002' order by tranno").Rows.Cast(Of DataRow).Select(
             Function(r) String.Join(" ", r(0), r(1), r(2), CDec(r(3)).ToString("0.##")))), "links")
         Expect("600 1600", Num(frm.DataGridView1, 1, "dramnt") & " " & Num(frm.DataGridView1, 1, "balamnt"), "ledger reloaded")
+        ' G500 has a line of each stock voucher type; the transfer's issue keeps its INT_LESS link.
+        GenrGLLink(1, "INT_LESS", "N001")
+        ShowItem(frm, "G500")
+        Expect("Are You Sure, Save above changes ?", String.Join("|", Dialogs(Sub() frm.cmdSav.PerformClick())), "G500 question")
+        Expect("1 TRF01 SALE01", String.Join("|", Rows("select tranno,dracctcode,cracctcode from gltranlink where vochno='N001'").Rows.Cast(Of DataRow).Select(
+            Function(r) String.Join(" ", r.ItemArray))), "transfer links")
     End Sub
 
     Public Sub PrintOpensTheReportWithTheLedger()
@@ -151,6 +166,11 @@ Module Tests
         frm.BranchList.SetItemChecked(1, False)
         frm.BranDefault.PerformClick()
         Expect("2 - North", String.Join("|", frm.BranchList.CheckedItems.Cast(Of Object)), "default")
+        Sql("insert into adbranch values (10, 'Ten')")
+        frm = OpenForm()
+        frm.BranAll.PerformClick()
+        frm.BranDefault.PerformClick()
+        Expect("1 - Main", String.Join("|", frm.BranchList.CheckedItems.Cast(Of Object)), "default beside branch 10")
     End Sub
 
     Public Sub LinkedDocumentShowsItsLedgerAtOnce()
