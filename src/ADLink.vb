@@ -86,8 +86,9 @@ Module ADLink
                 FrmType = Type.GetType(FrmPath, True, True)
                 frmD = Activator.CreateInstance(FrmType)
 
-                ' ShowDialog blocks until the form closes.
+                ' ShowDialog blocks until the form closes; the closed form is then disposed.
                 frmD.Showdialog()
+                frmD.Dispose()
                 On Error GoTo 0
             End If
         End If
@@ -160,6 +161,7 @@ Module ADLink
         frmD = Activator.CreateInstance(FrmType)
 
         frmD.Showdialog()
+        frmD.Dispose()
         On Error GoTo 0
     End Sub
 

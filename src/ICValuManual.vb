@@ -878,8 +878,8 @@ Public Class ICValuManual
             sBuilder.Append("</tr>")
         Next
 
-        ' The totals row has a fixed eight cells and does not follow the grid columns; the two
-        ' quantity totals and the closing quantity land in cells six to eight.
+        ' The totals row has the grid's sixteen cells: the quantity in, the quantity out and the
+        ' closing quantity stand under drqty, crqty and balqty.
         sBuilder.Append("<tr align='center' valign='top'>")
 
         sBuilder.Append("<td align='right' valign='top' style='border: solid 1px blue;'>")
@@ -890,6 +890,7 @@ Public Class ICValuManual
         sBuilder.Append("</td>")
         sBuilder.Append("<td align='left' valign='top' style='border: solid 1px blue;'>")
         sBuilder.Append("</td>")
+        sBuilder.Append("<td align='left' valign='top' style='border: solid 1px blue;'></td><td align='left' valign='top' style='border: solid 1px blue;'></td>")
         sBuilder.Append("<td align='left' valign='top' style='border: solid 1px blue;'>")
         sBuilder.Append("Total : ")
         sBuilder.Append("</td>")
@@ -897,13 +898,16 @@ Public Class ICValuManual
         sBuilder.Append(ttrdr.Text)
         sBuilder.Append("</td>")
 
+        sBuilder.Append("<td align='left' valign='top' style='border: solid 1px blue;'></td><td align='left' valign='top' style='border: solid 1px blue;'></td>")
         sBuilder.Append("<td align='center' valign='top' style='border: solid 1px black;'>")
         sBuilder.Append(ttrcr.Text)
         sBuilder.Append("</td>")
 
+        sBuilder.Append("<td align='left' valign='top' style='border: solid 1px blue;'></td><td align='left' valign='top' style='border: solid 1px blue;'></td>")
         sBuilder.Append("<td align='right' valign='top' style='border: solid 1px black;'>")
         sBuilder.Append(tclose.Text)
         sBuilder.Append("</td>")
+        sBuilder.Append("<td align='left' valign='top' style='border: solid 1px blue;'></td><td align='left' valign='top' style='border: solid 1px blue;'></td>")
         sBuilder.Append("</tr>")
 
         sBuilder.Append("</table>")
