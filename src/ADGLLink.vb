@@ -1,8 +1,6 @@
 Module ADGLLink
-    Dim mQuery, mstrPass, mvochtype, mvochno, mcliniccode, mErrMessage As String
-    Dim mtranno As Integer = 0, mconsshare As Double = 0, mincmamnt As Double = 0, mshareamnt As Double = 0
-    Dim msharecode As String = ""
-    Dim tservchgs As Double = 0, mincmcode As String = ""
+    Dim mQuery, mErrMessage As String
+    Dim mtranno As Integer = 0
     Public Sub RemoveGLLink(ByVal m_brancode, ByVal m_vochtype, ByVal m_vochno)
         mQuery = "update gltran" & sYearTag & " set iscancel=1 "
         mQuery = mQuery & "Where brancode=? and vochtype=? and vochno=? "

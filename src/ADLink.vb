@@ -141,19 +141,7 @@ Module ADLink
         sAccess = sAccess & IIf(Val(dtMenu.Rows(0).Item("AlowPrnt").ToString) >= 1, "1", "0")
         sAccess = sAccess & IIf(Val(dtMenu.Rows(0).Item("AlowView").ToString) >= 1, "1", "0")
         Dim frmD As Form
-        Dim FrmType As Type, FrmPath As String, strPass As String
-        Dim mobjclass As New Object
-        strPass = ""
-        strPass &= "<CTYPE>" & dsnCompType & "</CTYPE>"
-        strPass &= "<CSTR>" & dsnCompStr & "</CSTR>"
-        strPass &= "<CID>" & sCompCode & "</CID>"
-        strPass &= "<BID>" & sBranCode & "</BID>"
-        strPass &= "<UID>" & sUserId & "</UID>"
-        strPass &= "<MDES>" & sMenudesc & "</MDES>"
-        strPass &= "<FPAR>" & sFormpara & "</FPAR>"
-        strPass &= "<YID>" & sYearId & "</YID>"
-        strPass &= "<ACCESS>" & sAccess & "</ACCESS>"
-        strPass &= "<LINKDOC>" & sLinkDoc & "</LINKDOC>"
+        Dim FrmType As Type, FrmPath As String
         Dim FrmName As String = sFormname
         FrmPath = Application.ProductName & "." & FrmName
 

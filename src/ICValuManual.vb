@@ -7,9 +7,7 @@ Imports VB = Microsoft.VisualBasic
 ''' </summary>
 Public Class ICValuManual
 
-    Dim misErrors As VariantType
     Dim mQuery As String
-    Dim TmpQuery As String
     Dim mErrMessage As String
 
     Dim AlowAdd As Boolean
@@ -18,7 +16,6 @@ Public Class ICValuManual
     Dim AlowPrnt As Boolean
 
     Dim dtTable As Data.DataTable
-    Dim mitemcode As String
 
     Protected Overloads Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
 
@@ -115,7 +112,6 @@ Public Class ICValuManual
         If Len(Trim(itemcdfm.Text)) > 0 Then
             mdatefm = datefm.Value
             mdateto = dateto.Value
-            misErrors = Nothing
             Call ShowLedger()
         End If
     End Sub
@@ -177,8 +173,6 @@ Public Class ICValuManual
             MsgBox("Invalid Branch Selection!")
             Exit Sub
         End If
-
-        misErrors = Nothing
 
         If Not (Len(Trim(itemcdfm.Text)) > 0) Then
             ' With no item chosen, the lowest item code with stock transactions in the chosen
@@ -283,7 +277,6 @@ Public Class ICValuManual
         ' (2) last. The running balance computed below depends on this order.
         mQuery = mQuery & "order by dt.vochdate,dt.brancode,dt.seqno,dt.vochtype,dt.vochno,dt.tranno "
 
-        dtTable = New Data.DataTable("RptTable")
         dtTable = getdataseq(dsnCompType, dsnCompStr, mQuery)
 
         Dim dr As DataRow
@@ -587,10 +580,7 @@ Public Class ICValuManual
         dYrs = MsgBox("Are You Sure, Save above changes ?", MsgBoxStyle.YesNo, "Question")
         If dYrs = vbYes Then
             Dim rowx As Integer
-            Dim drqty As Decimal
-            Dim crqty As Decimal
             Dim drrate As Decimal
-            Dim crrate As Decimal
             Dim vochtype As String
             Dim vochno As String
             Dim brancode As Integer
@@ -601,8 +591,6 @@ Public Class ICValuManual
                 ' no blank new row.
                 For rowx = 0 To .RowCount - 1
                     drrate = 0
-                    crrate = 0
-                    crqty = 0
                     vochtype = ""
                     vochno = ""
                     brancode = 0
@@ -622,14 +610,6 @@ Public Class ICValuManual
                     If IsDBNull(.Rows(rowx).Cells("tranno").Value) Then
                     Else
                         tranno = Val(.Rows(rowx).Cells("tranno").Value)
-                    End If
-                    If IsDBNull(.Rows(rowx).Cells("drqty").Value) Then
-                    Else
-                        crqty = Val(.Rows(rowx).Cells("drqty").Value)
-                    End If
-                    If IsDBNull(.Rows(rowx).Cells("crqty").Value) Then
-                    Else
-                        crqty = crqty + Val(.Rows(rowx).Cells("crqty").Value)
                     End If
                     If IsDBNull(.Rows(rowx).Cells("drrate").Value) Then
                     Else
@@ -803,11 +783,6 @@ Public Class ICValuManual
         sBuilder.Append("<center><h3>Stock Valuation</center></h3>")
         sBuilder.Append("<center><h3>For the period : " & Format(datefm.Value, sDTDefaultFMT) & " - " & Format(dateto.Value, sDTDefaultFMT) & "</center></h3>")
         sBuilder.Append("<br />")
-
-        Dim HDR_1 As String = ""
-        HDR_1 = "ROWID,VOCHDATE,BRANCODE,VOCHTYPE,VOCHNO,ACCTCODE,ACCTDESC,REFNO,REFDATE,REMARKS,DEBIT,CREDIT"
-        Dim HDR_2 As String = ""
-        HDR_2 = "ROWID,TRANNO,DEBIT,CREDIT"
 
         sBuilder.Append("<p class='ex1'>")
         sBuilder.Append("<table width='100%' align='center' border='1px' cellpadding='5' cellspacing='0' ")

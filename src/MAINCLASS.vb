@@ -105,8 +105,6 @@ Public Class MAINCLASS
     ''' Returns the form without showing it, so the caller decides between Show and ShowDialog.
     ''' </summary>
     Function CallForm(ByVal s_objtag As Object) As Windows.Forms.Form
-        Dim mresult As String
-        mresult = ""
         sErrMsg = ""
         sisCallObj = True
         Para2Var(s_objtag)
