@@ -217,8 +217,7 @@ Module ADGLLink
             End If
         ElseIf m_vochtype = "CSL" Or m_vochtype = "SLS" Then
             Dim maccode, mreccode As String
-            maccode = ""
-            maccode = getitem(dsnCompType, dsnCompStr, "select commcode from adsetup where brancode=" & m_brancode & "")
+            maccode = getitem(dsnCompType, dsnCompStr, "select commcode from adsetup where brancode=" & m_brancode)
             mreccode = ""
             Dim mdt As DataTable
             mQuery = "select a.* "
@@ -465,8 +464,7 @@ Module ADGLLink
             End If
         ElseIf m_vochtype = "SRT" Or m_vochtype = "CSR" Then
             Dim mreccode As String
-            mreccode = ""
-            mreccode = getitem(dsnCompType, dsnCompStr, "select commcode from adsetup where brancode=" & m_brancode & "")
+            mreccode = getitem(dsnCompType, dsnCompStr, "select commcode from adsetup where brancode=" & m_brancode)
             If Len(Trim(mErrMessage)) <= 0 Then
                 mQuery = "Insert Into gltranlink" & sYearTag & "(brancode,vochtype,vochno,vochdate,"
                 mQuery = mQuery & "dracctcode,cracctcode,dramount,cramount,drremarks,crremarks,drremarksm,crremarksm,refno,trantype,"

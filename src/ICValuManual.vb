@@ -23,7 +23,7 @@ Public Class ICValuManual
         ' turned into Tab.
         Select Case (CType(msg.WParam.ToInt32(), System.Windows.Forms.Keys))
             Case Keys.Return
-                Dim strControlType As String = Me.ActiveControl.GetType.Name.Trim().ToString().ToUpper()
+                Dim strControlType As String = Me.ActiveControl.GetType.Name.ToUpper()
 
                 ' Only these exact type names match; derived controls, such as a grid's editing
                 ' box, keep normal Enter handling.
@@ -62,9 +62,9 @@ Public Class ICValuManual
         ' The version in the title comes from this form's dll in sComponentPath; when the file is
         ' absent the title ends in "Ver. " with nothing after it.
         If System.IO.File.Exists(sComponentPath & "\" & AssemblyVersion) Then
-            Dim myFVI As Object
+            Dim myFVI As FileVersionInfo
             myFVI = FileVersionInfo.GetVersionInfo(sComponentPath & "\" & AssemblyVersion)
-            Company = myFVI.FileVersion.ToString()
+            Company = myFVI.FileVersion
         End If
         Me.Text = sMenudesc & " @ " & sCompName & " (" & sUserId & ") Ver. " & Company
 
@@ -282,8 +282,8 @@ Public Class ICValuManual
         Dim dr As DataRow
         Dim dblBalQty As Double
         Dim dblBalance As Double
-        ttrdr.Text = CStr(0)
-        ttrcr.Text = CStr(0)
+        ttrdr.Text = "0"
+        ttrcr.Text = "0"
         dblBalQty = 0
         dblBalance = 0
         For Each dr In dtTable.Rows
@@ -751,8 +751,7 @@ Public Class ICValuManual
 
     Private Sub cmdPrnt_Click(sender As System.Object, e As System.EventArgs) Handles cmdPrnt.Click
         Me.Cursor = Cursors.AppStarting
-        Dim strPrint As String = ""
-        strPrint = ConvertToHtmlFile()
+        Dim strPrint As String = ConvertToHtmlFile()
         Me.Cursor = Cursors.Default
 
         ' The report is built from the grid as it stands, including rate edits not yet saved.
@@ -763,7 +762,6 @@ Public Class ICValuManual
         End With
     End Sub
     Private Function ConvertToHtmlFile() As String
-        Dim strReturn As String = ""
         Dim sBuilder As New System.Text.StringBuilder
         sBuilder.Append("<html xmlns='http://www.w3.org/1999/xhtml'>")
         sBuilder.Append("<head>")
@@ -890,8 +888,7 @@ Public Class ICValuManual
 
         sBuilder.Append("</body>")
         sBuilder.Append("</html>")
-        strReturn = sBuilder.ToString
-        Return strReturn
+        Return sBuilder.ToString
     End Function
 
 End Class

@@ -76,9 +76,7 @@ Public Class MAINCLASS
     ''' Returns the Double sum boxed as Object. For example, 1.5 and 2 give 3.5.
     ''' </summary>
     Function AddMyValues(ByVal Value1 As Double, ByVal Value2 As Double) As Object
-        Dim result As Double
-        result = Value1 + Value2
-        Return result
+        Return Value1 + Value2
     End Function
 
     ''' <summary>
@@ -86,8 +84,6 @@ Public Class MAINCLASS
     ''' after the form closes.
     ''' </summary>
     Function CallObject(ByVal s_objtag As Object) As Object
-        Dim mresult As String
-        mresult = ""
         sErrMsg = ""
         ' The call flag is set before Para2Var and InitSetup run.
         sisCallObj = True
@@ -97,8 +93,7 @@ Public Class MAINCLASS
         With frmD
             .Show()
         End With
-        mresult = sErrMsg
-        Return mresult
+        Return sErrMsg
     End Function
 
     ''' <summary>
