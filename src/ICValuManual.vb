@@ -52,21 +52,21 @@ Public Class ICValuManual
         Return Replace(value, "'", "''")
     End Function
 
-    Private Sub GLGenldgr_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub ICValuManual_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim dtBranch As Data.DataTable
 
-        Dim Company As String = ""
-        Dim AssemblyVersion As String
-        AssemblyVersion = Me.GetType.Assembly.GetName.Name
-        AssemblyVersion &= ".dll"
+        Dim FileVersion As String = ""
+        Dim AssemblyFile As String
+        AssemblyFile = Me.GetType.Assembly.GetName.Name
+        AssemblyFile &= ".dll"
         ' The version in the title comes from this form's dll in sComponentPath; when the file is
         ' absent the title ends in "Ver. " with nothing after it.
-        If System.IO.File.Exists(sComponentPath & "\" & AssemblyVersion) Then
+        If System.IO.File.Exists(sComponentPath & "\" & AssemblyFile) Then
             Dim myFVI As FileVersionInfo
-            myFVI = FileVersionInfo.GetVersionInfo(sComponentPath & "\" & AssemblyVersion)
-            Company = myFVI.FileVersion
+            myFVI = FileVersionInfo.GetVersionInfo(sComponentPath & "\" & AssemblyFile)
+            FileVersion = myFVI.FileVersion
         End If
-        Me.Text = sMenudesc & " @ " & sCompName & " (" & sUserId & ") Ver. " & Company
+        Me.Text = sMenudesc & " @ " & sCompName & " (" & sUserId & ") Ver. " & FileVersion
 
         ' Each position of sAccess is a flag for add, edit, delete and print, with "1" meaning
         ' allowed. A shorter string gives False for the missing positions.
@@ -523,7 +523,7 @@ Public Class ICValuManual
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExt.Click
         Me.Close()
     End Sub
-    Private Sub GenLedgr_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+    Private Sub ICValuManual_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -531,7 +531,7 @@ Public Class ICValuManual
 
     End Sub
 
-    Private Sub CompanyProfileToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExportToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If DataGridView1.Rows.Count <= 0 Then
             MsgBox("No Data Exist to Export!")
             Exit Sub
@@ -575,10 +575,10 @@ Public Class ICValuManual
     End Sub
 
     Private Sub cmdSav_Click(sender As System.Object, e As System.EventArgs) Handles cmdSav.Click
-        Dim dYrs As Object
+        Dim dAnswer As MsgBoxResult
         ' Nothing is written unless the user answers Yes.
-        dYrs = MsgBox("Are You Sure, Save above changes ?", MsgBoxStyle.YesNo, "Question")
-        If dYrs = vbYes Then
+        dAnswer = MsgBox("Are You Sure, Save above changes ?", MsgBoxStyle.YesNo, "Question")
+        If dAnswer = vbYes Then
             Dim rowx As Integer
             Dim drrate As Decimal
             Dim vochtype As String
